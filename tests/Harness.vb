@@ -4,8 +4,10 @@ Imports System.Runtime.ExceptionServices
 Imports System.Threading
 Imports Microsoft.Office.Interop.Excel
 
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
-''' Runs a test on a UI thread with the program's main window, answers the dialogs the code opens,
+''' Runs a test on the UI thread with the program's main window, answers the windows the code opens,
 ''' and writes logger CSV files.
 ''' </summary>
 Module Harness
@@ -15,11 +17,21 @@ Module Harness
     Private ReadOnly work As New Concurrent.BlockingCollection(Of Action)
     Private ReadOnly ui As Thread = StartUiThread()
 
+    ''' <summary>What each modal window answered showed: a message box's message, else the window's type name.</summary>
+    Public ReadOnly Shown As New List(Of String)
+    ''' <summary>What the next new progress window (Form2) gets done to it.</summary>
+    Property OnProgress As Action(Of Form)
+    Private ReadOnly replies As New Queue(Of Action(Of Form))
+    Private ReadOnly seen As New HashSet(Of Form)
+    Private WithEvents clock As System.Windows.Forms.Timer
+
     Private Function StartUiThread() As Thread
         Dim loopThread As New Thread(
             Sub()
                 SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
                 Registration.Install()
+                clock = New System.Windows.Forms.Timer With {.Interval = 20}
+                clock.Start()
                 For Each job In work.GetConsumingEnumerable()
                     job()
                 Next
@@ -34,12 +46,12 @@ Module Harness
         Dim failure As Exception = Nothing
         Using finished As New ManualResetEventSlim()
             work.Add(Sub()
+                         Shown.Clear() : replies.Clear() : OnProgress = Nothing
                          Try
                              body(MainWindow())
                          Catch ex As Exception
                              failure = ex
                          Finally
-                             Dialogs.StopAll()
                              For Each window In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()
                                  window.Dispose()
                              Next
@@ -58,21 +70,46 @@ Module Harness
         Return main
     End Function
 
+    ''' <summary>Answers the next modal windows, in order, by pressing these buttons.</summary>
+    Sub Reply(ParamArray buttons As String())
+        For Each button In buttons
+            replies.Enqueue(Sub(window) Press(window, button))
+        Next
+    End Sub
+
+    Sub Reply(answer As Action(Of Form))
+        replies.Enqueue(answer)
+    End Sub
+
+    ''' <summary>Each new modal window gets the next reply, or is closed when none is left; a new
+    ''' progress window gets OnProgress.</summary>
+    Private Sub Tick(sender As Object, e As EventArgs) Handles clock.Tick
+        For Each window In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().Where(Function(f) seen.Add(f)).ToList()
+            If TypeOf window Is ExcelRun.Form2 AndAlso OnProgress IsNot Nothing Then OnProgress.Invoke(window)
+            If Not window.Modal Then Continue For
+            Dim message = window.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+            Shown.Add(If(message Is Nothing, window.GetType().Name, CStr(message.GetValue(window))))
+            If replies.Count = 0 Then window.Close() Else replies.Dequeue()(window)
+        Next
+    End Sub
+
+    ''' <summary>Chooses the file in the file dialog that the Open button shows.</summary>
+    Sub Open(main As ExcelRun.Form1, path As String)
+        Dim choose As Action(Of Form) = Sub(dialog)
+                                            dialog.Controls.OfType(Of ComboBox)().Where(Function(c) c.GetType() Is GetType(ComboBox)).OrderBy(Function(c) c.Top).First().Text = path
+                                            Press(dialog, "Open")
+                                        End Sub
+        Dim later = replies.ToList()
+        replies.Clear()
+        replies.Enqueue(choose)
+        later.ForEach(AddressOf replies.Enqueue)
+        main.ButtonOpen.PerformClick()
+    End Sub
+
     ''' <summary>Raises a control's event as the user's action does (OnLeave, OnSelectionChangeCommitted).</summary>
     Sub Raise(control As Control, handler As String)
         control.GetType().GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(control, {EventArgs.Empty})
     End Sub
-
-    ''' <summary>Chooses the file in the file dialog that the Open button shows, then answers the next windows.</summary>
-    Function Open(main As ExcelRun.Form1, path As String, ParamArray replies As String()) As Dialogs
-        Dim answers As New Dialogs(Sub(dialog)
-                                       dialog.Controls.OfType(Of ComboBox)().Where(Function(c) c.GetType() Is GetType(ComboBox)).OrderBy(Function(c) c.Top).First().Text = path
-                                       Press(dialog, "Open")
-                                   End Sub)
-        answers.Reply(replies)
-        main.ButtonOpen.PerformClick()
-        Return answers
-    End Function
 
     ''' <summary>A control of the main window by its name.</summary>
     Function Control(main As ExcelRun.Form1, name As String) As Control
@@ -93,7 +130,7 @@ Module Harness
         window.Controls.OfType(Of Button)().First(Function(b) b.Text = button).PerformClick()
     End Sub
 
-    ''' <summary>Writes a logger CSV with samples rows, interval apart from 2014/01/01 00:00:00, where
+    ''' <summary>Writes a logger CSV with samples rows, seconds apart from 2014/01/01 00:00:00, where
     ''' sample i holds P_Avg[W] = i, P_Max[W] = 7i mod 10, P_Min[W] = i - 10, U_Avg[V] = 200 + i mod 3,
     ''' Freq[Hz] = 50 + i / 10. lead rows stand right under the Date row, tail rows at the end.</summary>
     Function WriteLog(samples As Integer, Optional label As String = "10sec", Optional seconds As Integer = 10,
@@ -123,43 +160,5 @@ Module Harness
         Dim last As Integer = sheet.Range("A1").End(XlDirection.xlDown).Row
         Return Enumerable.Range(2, last - 1).Select(Function(r) sheet.Range("A1").Offset(r - 1, col - 1).Value).ToArray()
     End Function
-
-    ''' <summary>Answers, in order, the modal windows that the code opens, from a timer that runs in their
-    ''' loops, and keeps the text of each (a message box's message, else the window's type name).</summary>
-    Class Dialogs
-        Public ReadOnly Shown As New List(Of String)
-        Private ReadOnly replies As New Queue(Of Action(Of Form))
-        Private ReadOnly seen As New HashSet(Of Form)
-        Private WithEvents clock As New System.Windows.Forms.Timer With {.Interval = 20}
-        Private Shared ReadOnly running As New List(Of System.Windows.Forms.Timer)
-
-        Shared Sub StopAll()
-            running.ForEach(Sub(timer) timer.Dispose())
-            running.Clear()
-        End Sub
-
-        Sub New(ParamArray first As Action(Of Form)())
-            running.Add(clock)
-            For Each answer In first
-                replies.Enqueue(answer)
-            Next
-            clock.Start()
-        End Sub
-
-        ''' <summary>Presses these buttons, one a window.</summary>
-        Sub Reply(buttons As String())
-            For Each button In buttons
-                replies.Enqueue(Sub(window) Press(window, button))
-            Next
-        End Sub
-
-        Private Sub Tick(sender As Object, e As EventArgs) Handles clock.Tick
-            For Each window In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso seen.Add(f)).ToList()
-                Dim message = window.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-                Shown.Add(If(message Is Nothing, window.GetType().Name, CStr(message.GetValue(window))))
-                If replies.Count > 0 Then replies.Dequeue()(window)
-            Next
-        End Sub
-    End Class
 
 End Module

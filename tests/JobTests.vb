@@ -22,7 +22,7 @@ Public Class JobTests
                        Assert.Equal({"0", "4", "40"}, {main.NumericSMin.Text, main.NumericEMin.Text, main.NumericESec.Text})
                        Assert.Equal({"Data1", "Graph1"}, {main.SheetDes.Name, main.ChartDes.Name})
                        Assert.Equal(Enumerable.Range(0, 29).Select(Function(i) CObj(At(i))), Column(main.SheetDes, 1))
-                       Assert.Equal(Enumerable.Range(1, 28).Select(Function(i) CObj(CDbl(i))), Column(main.SheetDes, 2).Skip(1))
+                       Assert.Equal({CObj(Nothing)}.Concat(Enumerable.Range(1, 28).Select(Function(i) CObj(CDbl(i)))), Column(main.SheetDes, 2))
                        Assert.Equal("[W]", main.ChartDes.Axes(XlAxisType.xlValue).AxisTitle.Text)
                        main.Close()
                        Assert.True(main.IsDisposed)
@@ -65,11 +65,10 @@ Public Class JobTests
                        Open(main, WriteLog(29))
                        SetPeriod(main, first, last)
                        If message.StartsWith("Enter") Then Control(main, "NumericSYear").Controls.OfType(Of TextBox)().First().Text = ""
-                       Dim answers As New Dialogs()
-                       answers.Reply({"OK", "OK"})
+                       Reply("OK", "OK")
                        main.ButtonAdd.PerformClick()
                        main.ButtonRenew.PerformClick()
-                       Assert.Equal({message, message}, answers.Shown)
+                       Assert.Equal({"DialogForm", message, message}, Shown)
                        Assert.Equal(2, main.BookDes.Sheets.Count)
                    End Sub)
     End Sub
@@ -106,12 +105,12 @@ Public Class JobTests
     Sub VersionMenuOpensTheVersionDialog()
         OnUiThread(Sub(main)
                        Dim name As String = Nothing
-                       Dim answers As New Dialogs(Sub(dialog)
-                                                      name = dialog.Controls.OfType(Of Label)().First().Text
-                                                      Press(dialog, "OK")
-                                                  End Sub)
+                       Reply(Sub(dialog)
+                                 name = dialog.Controls.OfType(Of Label)().First().Text
+                                 Press(dialog, "OK")
+                             End Sub)
                        main.VersionToolStripMenuItem.PerformClick()
-                       Assert.Equal({"VersionDisp"}, answers.Shown)
+                       Assert.Equal({"VersionDisp"}, Shown)
                        Assert.False(String.IsNullOrEmpty(name))
                    End Sub)
     End Sub
