@@ -1,6 +1,3 @@
-Option Strict On
-Option Explicit On
-
 Namespace My
 
     'Windows フォーム アプリケーション フレームワーク: Form1 がメイン フォームです。

@@ -1,6 +1,3 @@
-Option Strict On
-Option Explicit On
-
 Namespace My.Resources
 
     '厳密に型指定されたリソース クラス: Resources.resx の文字列を読み込みます。

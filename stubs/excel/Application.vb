@@ -100,7 +100,7 @@ Namespace Microsoft.Office.Interop.Excel
         Friend ReadOnly All As New List(Of Sheet)
         Friend Active As Sheet
         Friend Closed As Boolean
-        Private made As New Dictionary(Of String, Integer)
+        Private ReadOnly made As New Dictionary(Of String, Integer)
 
         Public ReadOnly Property Sheets As Sheets
         Public ReadOnly Property Worksheets As Sheets

@@ -178,10 +178,7 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-        Public Property NumberFormatLocal As Object
-            Get
-                Return Sheet.Formats.FirstOrDefault(Function(f) f.Key.Row = Top AndAlso f.Key.Col = Left).Value
-            End Get
+        Public WriteOnly Property NumberFormatLocal As Object
             Set(value As Object)
                 For r = Top To Bottom
                     For c = Left To Right
