@@ -93,16 +93,13 @@ Module Harness
         Next
     End Sub
 
-    ''' <summary>Chooses the file in the file dialog that the Open button shows.</summary>
-    Sub Open(main As ExcelRun.Form1, path As String)
-        Dim choose As Action(Of Form) = Sub(dialog)
-                                            dialog.Controls.OfType(Of ComboBox)().Where(Function(c) c.GetType() Is GetType(ComboBox)).OrderBy(Function(c) c.Top).First().Text = path
-                                            Press(dialog, "Open")
-                                        End Sub
-        Dim later = replies.ToList()
-        replies.Clear()
-        replies.Enqueue(choose)
-        later.ForEach(AddressOf replies.Enqueue)
+    ''' <summary>Chooses the file in the file dialog that the Open button shows, then presses these buttons.</summary>
+    Sub Open(main As ExcelRun.Form1, path As String, ParamArray buttons As String())
+        Reply(Sub(dialog)
+                  dialog.Controls.OfType(Of ComboBox)().Where(Function(c) c.GetType() Is GetType(ComboBox)).OrderBy(Function(c) c.Top).First().Text = path
+                  Press(dialog, "Open")
+              End Sub)
+        Reply(buttons)
         main.ButtonOpen.PerformClick()
     End Sub
 

@@ -37,8 +37,7 @@ Public Class RuleTests
     <Fact>
     Sub MoreThan1000RowsGiveTheNoticeAndDrawTheFirst1000()
         OnUiThread(Sub(main)
-                       Reply("OK")
-                       Open(main, WriteLog(1005))
+                       Open(main, WriteLog(1005), "OK")
                        Assert.Equal({"DialogForm", "The file holds more than 1000 data rows; only the first 1000 were taken."}, Shown)
                        Assert.Equal(At(999), Column(main.SheetDes, 1).Last())
                        SetPeriod(main, At(0), At(1004))

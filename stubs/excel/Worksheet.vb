@@ -220,8 +220,8 @@ Namespace Microsoft.Office.Interop.Excel
         ''' <summary>The first cell, row by row, whose text holds What, ignoring case; Nothing when none does.</summary>
         Public Function Find(What As Object) As Range
             Dim hits = Sheet.Values.Keys.Where(Function(k) k.Row >= Top AndAlso k.Row <= Bottom AndAlso k.Col >= Left AndAlso k.Col <= Right AndAlso
-                Sheet.TextAt(k.Row, k.Col).IndexOf(CStr(What), StringComparison.OrdinalIgnoreCase) >= 0)
-            If Not hits.Any() Then Return Nothing
+                Sheet.TextAt(k.Row, k.Col).IndexOf(CStr(What), StringComparison.OrdinalIgnoreCase) >= 0).ToList()
+            If hits.Count = 0 Then Return Nothing
             Dim first = hits.OrderBy(Function(k) k.Row).ThenBy(Function(k) k.Col).First()
             Return New Range(Sheet, first.Row, first.Col, first.Row, first.Col)
         End Function
