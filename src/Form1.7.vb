@@ -61,7 +61,8 @@ Partial Public Class Form1
             For n = 0 To endRow - staRow - 1 Step 0 'always not increment....
                 For fl = 0 To d - 1
                     tmpobj3 = tmpobj2.Offset(n, 0)
-                    If maxv < tmpobj3.Value Then
+                    ' The group's first value seeds the maximum, so a group of negative readings keeps its own.
+                    If fl = 0 Or maxv < tmpobj3.Value Then
                         maxv = tmpobj3.Value
                     End If
                     System.Runtime.InteropServices.Marshal.FinalReleaseComObject(tmpobj3)
@@ -76,6 +77,11 @@ Partial Public Class Form1
                 maxv = 0
                 flagDat = flagDat + 1
                 progFormF.ProgressBar1.Value = n
+                System.Windows.Forms.Application.DoEvents()
+                If cancFlag = True Then
+                    System.Runtime.InteropServices.Marshal.FinalReleaseComObject(tmpobj2)
+                    Exit Sub
+                End If
             Next
             System.Runtime.InteropServices.Marshal.FinalReleaseComObject(tmpobj2)
         ElseIf InStr(head_f, "Min") Then

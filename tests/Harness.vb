@@ -128,16 +128,16 @@ Module Harness
     End Sub
 
     ''' <summary>Writes a logger CSV with samples rows, seconds apart from 2014/01/01 00:00:00, where
-    ''' sample i holds P_Avg[W] = i, P_Max[W] = 7i mod 10, P_Min[W] = i - 10, U_Avg[V] = 200 + i mod 3,
+    ''' sample i holds P_Avg[W] = i, P_Max[W] = 7i mod 10 + maxBase, P_Min[W] = i - 10, U_Avg[V] = 200 + i mod 3,
     ''' Freq[Hz] = 50 + i / 10. lead rows stand right under the Date row, tail rows at the end.</summary>
     Function WriteLog(samples As Integer, Optional label As String = "10sec", Optional seconds As Integer = 10,
-                      Optional lead As String() = Nothing, Optional tail As String() = Nothing) As String
+                      Optional lead As String() = Nothing, Optional tail As String() = Nothing, Optional maxBase As Integer = 0) As String
         Dim lines As New List(Of String) From {"""HIOKI PW3360-21"",""V1.10""", """INTERVAL"",""" & label & """", "",
                                                """Date"",""Etime"",""Status"",""P_Avg[W]"",""P_Max[W]"",""P_Min[W]"",""U_Avg[V]"",""Freq[Hz]"""}
         lines.AddRange(If(lead, {}))
         For i = 0 To samples - 1
             lines.Add(String.Format(Globalization.CultureInfo.InvariantCulture, """{0:yyyy/MM/dd HH:mm:ss}"",{1},""0000"",{1},{2},{3},{4},{5}",
-                                    Start.AddSeconds(i * seconds), i, 7 * i Mod 10, i - 10, 200 + i Mod 3, 50 + i / 10))
+                                    Start.AddSeconds(i * seconds), i, 7 * i Mod 10 + maxBase, i - 10, 200 + i Mod 3, 50 + i / 10))
         Next
         lines.AddRange(If(tail, {}))
         Dim file = Path.Combine(Path.GetTempPath(), "excelrun-" & Guid.NewGuid().ToString("N") & ".csv")

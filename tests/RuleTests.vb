@@ -6,11 +6,12 @@ Public Class RuleTests
     ''' <summary>Add graph of a 29-sample log at 1min: groups of samples 1-6, 7-12, 13-18, 19-24 and a short 25-28.</summary>
     <Theory>
     <InlineData("P_Max[W]", "8 9 9 8 9")>
+    <InlineData("P_Max[W]", "-2 -1 -1 -2 -1", -10)>
     <InlineData("P_Min[W]", "-9 -3 3 9 15")>
     <InlineData("Freq[Hz]", "50.6 51.2 51.8 52.4 52.8")>
-    Sub ChartDataReducesEachGroup(item As String, values As String)
+    Sub ChartDataReducesEachGroup(item As String, values As String, Optional maxBase As Integer = 0)
         OnUiThread(Sub(main)
-                       Open(main, WriteLog(29))
+                       Open(main, WriteLog(29, maxBase:=maxBase))
                        main.ComboBox2.SelectedItem = item
                        main.ComboBox4.SelectedItem = "1min"
                        main.ButtonAdd.PerformClick()
