@@ -51,6 +51,9 @@ Partial Public Class Form1
             frm2.Owner = Me
             frm2.Show()
             If RunSou() = False Then
+                comp_flag = True
+                frm2.Close()
+                Me.Enabled = True
                 Exit Sub
             End If
             Make_intvalSou() '各時刻のセル範囲を算出

@@ -108,6 +108,8 @@ Partial Public Class Form1
         windowChart.Show()
 
         If (RunSou() = False) Then
+            comp_flag = True
+            windowChart.Close()
             Me.Enabled = True
             Exit Sub
         End If
@@ -214,6 +216,8 @@ L1:
         windowChart.Show()
 
         If (RunSou() = False) Then
+            comp_flag = True
+            windowChart.Close()
             Me.Enabled = True
             Exit Sub
         End If

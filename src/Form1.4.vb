@@ -263,6 +263,8 @@ checkerr:
         BookSou.Close(False)
         Marshal.FinalReleaseComObject(BookSou)
         Marshal.FinalReleaseComObject(BooksSou)
+        AppSou.Quit()
+        Marshal.FinalReleaseComObject(AppSou)
 
 
 
