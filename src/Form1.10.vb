@@ -90,6 +90,8 @@ Partial Public Class Form1
             ' Any other label, including a blank one, is taken as 3600.
             intvalue = 3600
         End If
+        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(tmpobj3)
+        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(tmpobj1)
         intvalSou = intvalue
         Return intvalue
     End Function

@@ -75,6 +75,7 @@ Partial Public Class Form1
         ' above it is taken as the end time.
         If (tmpobj4.Text = "MEMORY FULL" Or tmpobj4.Text = "CARD FULL") Then
             tmpobj2 = tmpobj1.End(Excel.XlDirection.xlDown)
+            Marshal.FinalReleaseComObject(tmpobj4)
             tmpobj4 = tmpobj2.Offset(-1, 0)
             Marshal.FinalReleaseComObject(tmpobj2)
         End If
