@@ -322,9 +322,9 @@ errExit:    'オブジェクトが存在しない場合
     End Sub
 
     Private Sub BackgroundWorker1_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
-        ' RunWorkerCompleted also fires when the open in DoWork throws, so a value of 1 means only
+        ' RunWorkerCompleted also fires when the open in DoWork throws, so ONON means only
         ' that the worker has finished, not that BookSou is valid.
-        backFlag = 1
+        backFlag = ONON
     End Sub
     '---------------------------------------------------------------------------------
     'エラーが発生した場合の終了処理

@@ -29,7 +29,7 @@ Partial Public Class Form1
 
             ' A nonzero openFlag means a workbook from an earlier open is still held and must be
             ' released before a new one is loaded.
-            If openFlag <> 0 Then
+            If openFlag <> OFFOFF Then
                 ReleExcel()
             End If
 
@@ -109,7 +109,7 @@ Partial Public Class Form1
 
             frm2.Close()
 
-            If limitFlag = 1 Then
+            If limitFlag = ONON Then
                 MessageBox.Show(My.Resources.String14, "")
             End If
 
@@ -146,7 +146,7 @@ Partial Public Class Form1
             RelSou()        '元ファイルの開放
 
             ' Marks that a workbook is loaded, so the next open releases it first.
-            openFlag = 1
+            openFlag = ONON
             Me.Enabled = True
 
             Exit Sub

@@ -100,10 +100,10 @@ Partial Public Class Form1
     Public Function Make_rowNumSel()
         Dim rowNumSel As Integer = Make_rowNumSou()
         '初期値  制限　
-        limitFlag = 0
+        limitFlag = OFFOFF
         If LimitRow < rowNumSel Then
             'Globanがあった場合の制限　変数セットとフラグ
-            limitFlag = 1
+            limitFlag = ONON
             rowNumSel = LimitRow
         End If
         Return rowNumSel

@@ -38,12 +38,12 @@ Partial Public Class Form1
                 BackgroundWorker1.RunWorkerAsync()
             End If
 
-            ' Pumps messages until backFlag becomes 1. It is then reset to 0 so the next call
+            ' Pumps messages until backFlag becomes ONON. It is then reset to OFFOFF so the next call
             ' waits again. BookSou is only used after this wait.
             While (True)
                 Application.DoEvents()
-                If backFlag = 1 Then
-                    backFlag = 0
+                If backFlag = ONON Then
+                    backFlag = OFFOFF
                     Exit While
                 End If
 
@@ -112,7 +112,7 @@ checkerr:
     Sub CheckCsv()
         Dim Ctmp As Integer
         Dim i As Integer
-        If openFlag = 0 Then
+        If openFlag = OFFOFF Then
 
             AppDes = CreateObject("Excel.Application")
             AppDes.Visible = True
@@ -229,7 +229,7 @@ checkerr:
     End Sub
 
     Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        If openFlag = 0 Then
+        If openFlag = OFFOFF Then
             Exit Sub
         Else
             ' Only references are released. Nothing here closes the workbook or quits Excel.
