@@ -314,7 +314,7 @@ errExit:    'オブジェクトが存在しない場合
     '-------------------------------------------------------------------------------
     Private Sub BackgroundWorker1_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
         'ファイルオープン
-        BookSou = BooksSou.open(filePass, , True)
+        BookSou = BooksSou.open(filePath, , True)
 
     End Sub
 

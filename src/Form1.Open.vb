@@ -46,7 +46,7 @@ Partial Public Class Form1
             ChartDes = ChartsDes.Add
             AppDes.Visible = True
 
-            filePass = OpenFileDialog1.FileName
+            filePath = OpenFileDialog1.FileName
 
             frm2.Owner = Me
             frm2.Show()

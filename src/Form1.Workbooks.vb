@@ -22,7 +22,7 @@ Partial Public Class Form1
         BooksSou = AppSou.Workbooks
 
 
-        If File.Exists(filePass) = False Then
+        If File.Exists(filePath) = False Then
             MessageBox.Show(My.Resources.String10, "")
             RunSou = False
             EndError()

@@ -71,7 +71,7 @@ Partial Public Class Form1
     ''' </summary>
     Dim data(2000, 0) As Object '取り出しデータ
 
-    Dim filePass As String ' 書き込みファイル
+    Dim filePath As String ' 読込みファイル
     Dim openFlag As Integer = OFFOFF ' 開く処理してるか？
     Dim staTime As Double
     Dim endTime As Double
