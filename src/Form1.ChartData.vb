@@ -2,11 +2,8 @@ Option Strict Off
 Option Explicit On
 
 Imports Excel = Microsoft.Office.Interop.Excel
-Imports VB = Microsoft.VisualBasic
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
-    '################__Accesseers____#####################
-
     '################_______________ChartData____#####################
     Sub ChartData(ByVal head_f As String, ByVal pasCol As Integer, ByVal progFormF As Form2)
         Dim n, d As Integer

@@ -1,29 +1,17 @@
 Imports System.Runtime.InteropServices
 
-Imports Microsoft.VisualBasic.FileIO.FileSystem
-
 Imports Excel = Microsoft.Office.Interop.Excel
 
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-
-#Region " Program Variables "
-
-    ' Not ByRef variables
-    '   Sheet[Sou/Des] - для записи простых значений и сложных функций
-    '   tmpobj[num]    - для хранения промежуточных объектов и шаблонных функций
-
-    ' Unreflected Parameters in Dialogs
-
     Public Sub ChartDataOp()
         Dim row_count, j As Integer
 
         row_count = Make_rowNumSel()
-        j = 1
-        ' Any failure, including no "Date" in column 1 (Find returns Nothing), jumps to hell and
-        ' ends the program.
-        On Error GoTo hell
+        ' Any failure, including no "Date" in column 1 (Find returns Nothing), jumps to
+        ' ErrorHandler and ends the program.
+        On Error GoTo ErrorHandler
         tmpobj1 = SheetSou.Columns(1) ' Выбираем первый столбик
         tmpobj2 = tmpobj1.Find(What:="Date") ' Ищем в нем дату
         Marshal.FinalReleaseComObject(tmpobj1)
@@ -33,7 +21,7 @@ Partial Public Class Form1
 
         ' Values start 1 + powOffset rows below "Date"; with powOffset = 2 the first value is 3
         ' rows down.
-        tmpobj1 = tmpobj2.Offset(1 + powOffset, 3) ' Для insight
+        tmpobj1 = tmpobj2.Offset(1 + powOffset, 3)
         ' data needs at least row_count + 1 rows.
         For j = 0 To row_count - 1
             tmpobj3 = tmpobj1.Offset(j, 0)
@@ -64,14 +52,12 @@ Partial Public Class Form1
         tmpobj1.Value = data
         Marshal.FinalReleaseComObject(tmpobj1)
         Exit Sub
-hell:
+ErrorHandler:
         Err.Clear()
 
         EndError()
         MessageBox.Show(My.Resources.String6, "")
         Environment.Exit(0)
     End Sub
-
-#End Region
 
 End Class
