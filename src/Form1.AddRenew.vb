@@ -56,8 +56,6 @@ Partial Public Class Form1
     ''' timestamps below it.
     ''' </summary>
     Sub TimeOriDisp()
-        Dim iColTime As Integer = 1
-        Dim strTMP As String
         tmpobj1 = SheetSou.Columns(1)
         tmpobj2 = tmpobj1.Find(What:="Date")
         Marshal.FinalReleaseComObject(tmpobj1)
@@ -66,9 +64,8 @@ Partial Public Class Form1
         tmpobj1 = tmpobj2.Offset(1 + powOffset, 0)
         Marshal.FinalReleaseComObject(tmpobj2)
         staTime = ToHalfAdjust(tmpobj1.Value.ToOADate, 20)
-        strTMP = tmpobj1.Value
+        Label14.Text = tmpobj1.Value
         Marshal.FinalReleaseComObject(tmpobj2)
-        Label14.Text = strTMP
         tmpobj4 = tmpobj1.End(Excel.XlDirection.xlDown)
 
         ' A log ending in one of these marker rows has no timestamp in its last cell, so the cell

@@ -1,6 +1,4 @@
 Option Explicit On
-Imports Microsoft.Office.Interop
-Imports System
 
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
@@ -10,9 +8,8 @@ Partial Public Class Form1
     'Globanがいる行数を算出(データ数)
     Public Function Make_rowNumSou()
         Dim rowNumSou As Integer = 0
-        Dim colNum As Integer = 1
 
-        tmpobj1 = SheetSou.Columns(colNum)
+        tmpobj1 = SheetSou.Columns(1)
         ' If no cell in column A matches, Find returns Nothing and the Offset call below fails.
         tmpobj2 = tmpobj1.Find(What:="Date")
         System.Runtime.InteropServices.Marshal.FinalReleaseComObject(tmpobj1)
@@ -53,8 +50,7 @@ Partial Public Class Form1
     '読込みArrayのCheckInterval
     Public Function Make_intvalSou()
         Dim intvalue As Integer
-        Dim colIntNum As Integer = 1
-        tmpobj2 = SheetSou.Columns(colIntNum)
+        tmpobj2 = SheetSou.Columns(1)
         tmpobj1 = tmpobj2.Find(What:="INTERVAL")
         System.Runtime.InteropServices.Marshal.FinalReleaseComObject(tmpobj2)
 
@@ -174,10 +170,9 @@ Partial Public Class Form1
         Dim bRet As Boolean
         bRet = IsLeapYear(iYear)
         If bRet = False Then
-            ' The string is converted to the Integer return type.
-            Return "28"
+            Return 28
         Else
-            Return "29"
+            Return 29
         End If
     End Function
 

@@ -36,8 +36,6 @@ Partial Public Class Form1
 
     '时间的数据写入
     Public Sub TimePasteOp()
-        Dim d As Integer
-        d = 1
         ' Any failure, including a missing "Date" header, ends the process after EndError.
         On Error GoTo Err_Handle
         Dim rowNumSel As Integer
@@ -80,11 +78,7 @@ Err_Handle:
     '时间的数据写入
     Public Sub TimePaste()
         Dim rowNumSel As Integer
-        Dim colNumSel As Integer
         rowNumSel = Make_intvalSel()
-        ' This is the number of source rows between samples. CInt rounds, so a selected interval
-        ' of 60 s over a 10 s source gives 6.
-        colNumSel = CInt(rowNumSel / intvalSou)
 
         Dim rowNumTmp As Integer
         Dim rowNumLim As Integer
@@ -93,6 +87,8 @@ Err_Handle:
         Dim remain As Integer
         Dim dataRows As Integer = 0
         rowNumTmp = 0
+        ' This is the number of source rows between samples. CInt rounds, so a selected interval
+        ' of 60 s over a 10 s source gives 6.
         rowNumIncre = CInt(rowNumSel / intvalSou)
         ' This is how many source rows LimitRow samples span when they are rowNumIncre rows apart;
         ' with rowNumIncre = 5 that is 4996.
@@ -110,7 +106,6 @@ Err_Handle:
                          + CDbl(NumericEHour.Text) / 24 + CDbl(NumericEMin.Text) / 1440 + CDbl(NumericESec.Text) / 86400, 20)
 
         Dim i As Integer
-        i = 1
         On Error GoTo Err_Handle
 
         ' A tenth of a second is taken off before rounding up, so a start lying exactly on a
@@ -168,7 +163,7 @@ Err_Handle:
         If rowNumLim < endRow - staRow + 1 Then '大于1000
             rowNumTmp = rowNumLim
             ' Keeps exactly LimitRow samples, with the first at staRow.
-            endRow = staRow + (LimitRow - 1) * colNumSel
+            endRow = staRow + (LimitRow - 1) * rowNumIncre
         Else
             rowNumTmp = endRow - staRow + 1
         End If
@@ -177,11 +172,11 @@ Err_Handle:
         data(0, 0) = "Date" : data(1, 0) = tmpobj1.Value
         offset = offset + 1
 
-        ' Step 0 leaves i to the inner loop, which advances it colNumSel rows per sample and stops
-        ' at rowNumTmp - 1, so the last row is always written. With colNumSel = 3 and rowNumTmp =
+        ' Step 0 leaves i to the inner loop, which advances it rowNumIncre rows per sample and stops
+        ' at rowNumTmp - 1, so the last row is always written. With rowNumIncre = 3 and rowNumTmp =
         ' 8, rows 0, 3, 6 and 7 are read.
         For i = 0 To rowNumTmp - 1 - 1 Step 0
-            For j = 0 To colNumSel - 1
+            For j = 0 To rowNumIncre - 1
                 i = i + 1
                 If rowNumTmp = i + 1 Then Exit For
             Next j
